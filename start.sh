@@ -3,8 +3,8 @@
 # fastcgi-mono-server4 on 127.0.0.1:$PORT (8080), the sign-in stand-in at /signin. "./start.sh stop" stops it.
 set -euo pipefail
 root=$(cd "$(dirname "$0")" && pwd)
-run=$root/.run
 port=${PORT:-8080}
+run=$root/.run/$port
 if [ -f "$run/fcgi.pid" ]; then
   kill "$(cat "$run/fcgi.pid")" 2>/dev/null || true
   nginx -p "$run" -c "$run/nginx.conf" -s stop 2>/dev/null || true
@@ -12,9 +12,9 @@ if [ -f "$run/fcgi.pid" ]; then
 fi
 [ "${1:-}" = stop ] && exit 0
 
-if ! command -v fastcgi-mono-server4 nginx sqlite3 >/dev/null; then
+if ! dpkg -s mono-complete mono-fastcgi-server4 nginx-light sqlite3 curl >/dev/null 2>&1; then
   apt-get update
-  DEBIAN_FRONTEND=noninteractive apt-get install -y mono-complete mono-fastcgi-server4 nginx-light sqlite3
+  DEBIAN_FRONTEND=noninteractive apt-get install -y mono-complete mono-fastcgi-server4 nginx-light sqlite3 curl
 fi
 dotnet build "$root/src/App.vbproj" -nologo -v q
 dotnet build "$root/stubs/Stubs.vbproj" -nologo -v q
@@ -44,7 +44,11 @@ fastcgi-mono-server4 /applications=/:"$root/src/",/signin:"$root/stubs/" /socket
 echo $! > "$run/fcgi.pid"
 nginx -p "$run" -c "$run/nginx.conf"
 for _ in $(seq 120); do
-  curl -sf -o /dev/null "http://127.0.0.1:$port/survey1.aspx" && break
+  if curl -sf -o /dev/null "http://127.0.0.1:$port/survey1.aspx"; then
+    echo "Open http://127.0.0.1:$port/survey1.aspx (sign in at http://127.0.0.1:$port/signin/signin.ashx)"
+    exit 0
+  fi
   sleep 1
 done
-echo "Open http://127.0.0.1:$port/survey1.aspx (sign in at http://127.0.0.1:$port/signin/signin.ashx)"
+echo "The site did not start: see $run/fcgi.log" >&2
+exit 1
