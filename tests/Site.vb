@@ -37,9 +37,12 @@ Public Module Site
         Return form
     End Function
 
-    Public Function Answers(ByVal ParamArray values() As String) As String()
+    ''' <summary>
+    ''' The postback of pressing Next with the six answers chosen.
+    ''' </summary>
+    Public Function PressNext(ByVal html As String, ByVal ParamArray answers() As String) As Dictionary(Of String, String)
         Dim names = {"ddlHowManyVehicles", "ddlAge", "ddlHowManyYears", "ddlHowManyTires", "ddlWhatTireBrand", "ddlHowDidYouHear"}
-        Return names.Zip(values, Function(name, value) {name, value}).SelectMany(Function(pair) pair).ToArray()
+        Return PostBack(html, names.Zip(answers, Function(name, value) {name, value}).SelectMany(Function(pair) pair).Concat({"btnNext", "Next"}).ToArray())
     End Function
 
     Public Function Matches(ByVal html As String, ByVal pattern As String) As String()
