@@ -338,24 +338,24 @@ Public Class mobile_CydeTec_user_survey1
         If Request.Browser.Cookies Then
             Dim cookie As HttpCookie = Request.Cookies("survey")
             If Not cookie Is Nothing Then
-                ' A missing key falls back to "-1", the blank placeholder's value. If a stored
-                ' value is no longer among the bound answers, the SelectedValue setter throws.
-                ddlHowManyVehicles.SelectedValue = IIf(cookie("vehicles") Is Nothing, "-1", cookie("vehicles"))
-                ddlAge.SelectedValue = IIf(cookie("age") Is Nothing, "-1", cookie("age"))
-                ddlHowManyYears.SelectedValue = IIf(cookie("years") Is Nothing, "-1", cookie("years"))
-                ddlHowManyTires.SelectedValue = IIf(cookie("tires") Is Nothing, "-1", cookie("tires"))
-                ddlWhatTireBrand.SelectedValue = IIf(cookie("brand") Is Nothing, "-1", cookie("brand"))
-                ddlHowDidYouHear.SelectedValue = IIf(cookie("hear") Is Nothing, "-1", cookie("hear"))
+                ' A missing key, or a stored value no longer among the bound answers, falls back
+                ' to "-1", the blank placeholder's value.
+                ddlHowManyVehicles.SelectedValue = IIf(ddlHowManyVehicles.Items.FindByValue(cookie("vehicles")) Is Nothing, "-1", cookie("vehicles"))
+                ddlAge.SelectedValue = IIf(ddlAge.Items.FindByValue(cookie("age")) Is Nothing, "-1", cookie("age"))
+                ddlHowManyYears.SelectedValue = IIf(ddlHowManyYears.Items.FindByValue(cookie("years")) Is Nothing, "-1", cookie("years"))
+                ddlHowManyTires.SelectedValue = IIf(ddlHowManyTires.Items.FindByValue(cookie("tires")) Is Nothing, "-1", cookie("tires"))
+                ddlWhatTireBrand.SelectedValue = IIf(ddlWhatTireBrand.Items.FindByValue(cookie("brand")) Is Nothing, "-1", cookie("brand"))
+                ddlHowDidYouHear.SelectedValue = IIf(ddlHowDidYouHear.Items.FindByValue(cookie("hear")) Is Nothing, "-1", cookie("hear"))
 
             End If
         Else
             ' Session keys use the same names as the cookie subkeys.
-            ddlHowManyVehicles.SelectedValue = IIf(Session("vehicles") Is Nothing, "-1", Session("vehicles"))
-            ddlAge.SelectedValue = IIf(Session("age") Is Nothing, "-1", Session("age"))
-            ddlHowManyYears.SelectedValue = IIf(Session("years") Is Nothing, "-1", Session("years"))
-            ddlHowManyTires.SelectedValue = IIf(Session("tires") Is Nothing, "-1", Session("tires"))
-            ddlWhatTireBrand.SelectedValue = IIf(Session("brand") Is Nothing, "-1", Session("brand"))
-            ddlHowDidYouHear.SelectedValue = IIf(Session("hear") Is Nothing, "-1", Session("hear"))
+            ddlHowManyVehicles.SelectedValue = IIf(ddlHowManyVehicles.Items.FindByValue(Session("vehicles")) Is Nothing, "-1", Session("vehicles"))
+            ddlAge.SelectedValue = IIf(ddlAge.Items.FindByValue(Session("age")) Is Nothing, "-1", Session("age"))
+            ddlHowManyYears.SelectedValue = IIf(ddlHowManyYears.Items.FindByValue(Session("years")) Is Nothing, "-1", Session("years"))
+            ddlHowManyTires.SelectedValue = IIf(ddlHowManyTires.Items.FindByValue(Session("tires")) Is Nothing, "-1", Session("tires"))
+            ddlWhatTireBrand.SelectedValue = IIf(ddlWhatTireBrand.Items.FindByValue(Session("brand")) Is Nothing, "-1", Session("brand"))
+            ddlHowDidYouHear.SelectedValue = IIf(ddlHowDidYouHear.Items.FindByValue(Session("hear")) Is Nothing, "-1", Session("hear"))
         End If
 
 
@@ -366,8 +366,8 @@ Public Class mobile_CydeTec_user_survey1
         If Request.Browser.Cookies Then
             Dim cookie As HttpCookie
 
-            ' A new cookie lives 30 days and has Secure set, so the browser sends it only over
-            ' HTTPS.
+            ' The cookie lives 30 days from each save and has Secure set, so the browser sends
+            ' it only over HTTPS.
             If Request.Cookies("survey") Is Nothing Then
                 cookie = New HttpCookie("survey")
                 cookie.Expires = DateTime.Now.AddDays(30)
@@ -382,6 +382,7 @@ Public Class mobile_CydeTec_user_survey1
             Else
                 ' Set replaces existing subkeys, so repeated saves never add duplicate values.
                 cookie = Request.Cookies("survey")
+                cookie.Expires = DateTime.Now.AddDays(30)
                 cookie.Secure = True
                 cookie.Values.Set("vehicles", ddlHowManyVehicles.SelectedValue)
                 cookie.Values.Set("age", ddlAge.SelectedValue)
