@@ -296,15 +296,15 @@ Public Class mobile_CydeTec_user_survey1
         Me.step1Presenter.GetPromotions(PromotionType.Tire, PromotionCommClassType.MiddleTire)
     End Sub
 
-    Protected Sub LoadVehicleMakeData(ByVal yearD As Integer)
+    Protected Sub LoadVehicleMakeData(ByVal yearID As Integer)
         Dim dataLoadingContext As String = String.Empty
 
-        dataLoadingContext = "yearD=" + yearD.ToString()
+        dataLoadingContext = "yearID=" + yearID.ToString()
 
         Diagnostics.CurrentContext.AddTraceInfo(Me.GetType().Name, "LoadVehicleMakeData", dataLoadingContext)
 
         ' The first argument is passed as -1 here.
-        Me.step1Presenter.GetVehicleMakes(-1, yearD)
+        Me.step1Presenter.GetVehicleMakes(-1, yearID)
     End Sub
 
     Protected Sub LoadVehicleModelData(ByVal promotionID As Integer, ByVal makeID As Integer, ByVal yearID As Integer)
@@ -410,7 +410,7 @@ Public Class mobile_CydeTec_user_survey1
 
     Protected Sub LoadValidatedData(ByVal dataReturn As Step1ValidationItems)
         ' The result is kept in ViewState through Step1ValidationResult.
-        Me.Step1ValidationResult = dataReturn.Vaid
+        Me.Step1ValidationResult = dataReturn.Valid
     End Sub
 
     Protected Sub DisplaySurveyConfigurables(ByVal configurables As System.Collections.Generic.List(Of SurveyQuestion))
@@ -423,9 +423,9 @@ Public Class mobile_CydeTec_user_survey1
 
         ' Question numbers 6 to 11 map to the six drop-downs. SingleOrDefault throws if two
         ' questions share a number. A missing question leaves its label and drop-down untouched.
-        Dim howMany As SurveyQuestion = configurables.Where(Function(x) x.Number = 6).SingleOrDefault()
-        If Not howMany Is Nothing Then
-            Me.DisplaySurveyQuestionDropDown(howMany, Me.lblHowManyVehicles, Me.ddlHowManyVehicles)
+        Dim howManyVehicles As SurveyQuestion = configurables.Where(Function(x) x.Number = 6).SingleOrDefault()
+        If Not howManyVehicles Is Nothing Then
+            Me.DisplaySurveyQuestionDropDown(howManyVehicles, Me.lblHowManyVehicles, Me.ddlHowManyVehicles)
             ' The placeholder is inserted after binding so it sits at index 0. Both the CSS check
             ' in Load and the "-1" fallback rely on that position.
             Me.ddlHowManyVehicles.Items.Insert(0, New ListItem("", "-1"))

@@ -50,7 +50,7 @@ Namespace MinoLix.Web.BusinessObjects
     End Class
 
     Public Class Step1ValidationItems
-        Public Property Vaid As Integer
+        Public Property Valid As Integer
     End Class
 
 End Namespace
