@@ -66,7 +66,7 @@ Public Class mobile_CydeTec_user_survey1
 
         If Request.IsAuthenticated Then
             If Profile.CartID > 0 Then
-                Me.CartID = Integer.Parse(Profile.CartID)
+                Me.CartID = Profile.CartID
             Else
                 Me.CartID = 0
             End If
@@ -332,7 +332,6 @@ Public Class mobile_CydeTec_user_survey1
         Me.step1Presenter.GetSurveyConfigurables(promotionID)
 
         'restore values from cookie if they exist
-        Dim arrConfigurables As New List(Of SurveyQuestion)
         ' This capability check must match the one in SavePageData, so answers are read from the
         ' same store they were written to.
         If Request.Browser.Cookies Then
